@@ -7,6 +7,7 @@ Imports Xunit
 Public Class installerMdac1Tests
 
     Const sDataAccess As String = "Software\Microsoft\DataAccess"
+    Const sAppKey As String = "HKEY_LOCAL_MACHINE\Software\FentaTo\Handy Dandy Planner"
 
     Public Sub New()
         ' Each test starts with no MDAC recorded
@@ -30,29 +31,32 @@ Public Class installerMdac1Tests
     <Fact>
     Public Sub UpdateRegistry_SetsNewInstallFlag()
         Call New installerMdac1().UpdateRegistry()
-        Assert.Equal("true", Registry.GetValue("HKEY_LOCAL_MACHINE\Software\FentaTo\Handy Dandy Planner", "NewInstall", Nothing))
+        Assert.Equal("true", Registry.GetValue(sAppKey, "NewInstall", Nothing))
     End Sub
 
     <Fact>
     Public Sub Install_WithoutMdac_SetsFlagAndWaitsForMdacSetup()
         Registry.LocalMachine.DeleteSubKeyTree("Software\FentaTo", False)
         Assert.Equal("2.8", RunInstall(StandInDir()))
-        Assert.Equal("true", Registry.GetValue("HKEY_LOCAL_MACHINE\Software\FentaTo\Handy Dandy Planner", "NewInstall", Nothing))
+        Assert.Equal("true", Registry.GetValue(sAppKey, "NewInstall", Nothing))
     End Sub
 
     <Theory>
-    <InlineData("2.5", "2.8")>
-    <InlineData(Nothing, "2.8")>
-    <InlineData("2.6", "2.6")>
-    Public Sub Install_RunsMdacSetupOnlyBelowVersion(ByVal sVersion As String, ByVal sExpected As String)
+    <InlineData("2.5", True)>
+    <InlineData(Nothing, True)>
+    <InlineData("2.6", False)>
+    Public Sub Install_RunsMdacSetupOnlyBelowVersion(ByVal sVersion As String, ByVal bRuns As Boolean)
         Dim oKey As RegistryKey = Registry.LocalMachine.CreateSubKey(sDataAccess)
         If sVersion IsNot Nothing Then oKey.SetValue("FullInstallVer", sVersion)
         oKey.Close()
 
-        ' Where MDAC is current, SetupDir holds no setup: Install must start nothing
-        Dim sSetupDir As String = StandInDir()
-        If sVersion = "2.6" Then sSetupDir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName & Path.DirectorySeparatorChar
-        Assert.Equal(sExpected, RunInstall(sSetupDir))
+        If bRuns Then
+            Assert.Equal("2.8", RunInstall(StandInDir()))
+        Else
+            ' SetupDir holds no setup here: Install must start nothing
+            Dim oEmpty As DirectoryInfo = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()))
+            Assert.Equal(sVersion, RunInstall(oEmpty.FullName & Path.DirectorySeparatorChar))
+        End If
     End Sub
 
 End Class
