@@ -72,7 +72,7 @@ Imports System.Windows.Forms
 
         ' Make sure the software key is present
         oKey = Registry.LocalMachine    'LocalMachine
-        oKey.CreateSubKey("Software\FentaTo\Handy Dandy Planner")
+        oKey.CreateSubKey("Software\FentaTo\Handy Dandy Planner").Close()
         oKey.Close()
 
         ' Write the key that tells HDS to launch the
@@ -126,7 +126,7 @@ Imports System.Windows.Forms
                     sTemp = CType(oDataKey.GetValue("FullInstallVer", "0.00"), String)
                     ' With no FullInstallVer value the default "0.00" is read, which is below
                     ' "2.6", so the MDAC installer runs.
-                    If sTemp >= sVersion Then bResponse = False
+                    If Val(sTemp) >= Val(sVersion) Then bResponse = False
                     oDataKey.Close()
 
                 End If
