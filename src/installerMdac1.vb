@@ -86,7 +86,7 @@ Imports System.Windows.Forms
 
     Public Sub InstallMdac()
 
-        Dim oProcess As New System.Diagnostics.Process
+        Dim oProcess As System.Diagnostics.Process
 
         oProcess = System.Diagnostics.Process.Start(SetupDir & "MDAC_Typ.exe", "")
 
